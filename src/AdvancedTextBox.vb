@@ -195,6 +195,15 @@ Public Class AdvancedTextBox
             SearchField2Value = _sSearchField2Value
         End Get
     End Property
+
+    Public Property Condition() As String
+        Set(ByVal Value As String)
+            _sCondition = Value
+        End Set
+        Get
+            Condition = _sCondition
+        End Get
+    End Property
     ' 20221214 71616 Add in ability to set the SearchCondition that can be used to define the SelectQuery and LoadQuery on 
     ' the Listing form
     <System.ComponentModel.Browsable(False)> _
