@@ -1,10 +1,10 @@
 Imports CentralHandlerLibrary
 
 ''' <summary>
-''' The host's part for the tests: a central handler whose database holds a few parameters,
-''' images (small PNGs drawn here) and the "not specified" question.
+''' The host's part: a central handler whose database holds a few parameters, images (small PNGs
+''' drawn here) and the "not specified" question, with the images menu registered.
 ''' </summary>
-Module HostData
+Public Module HostData
     Public Function NewHandler() As Handler
         Dim chlHandler As New Handler
         Dim dseTables As DataSet = chlHandler.DatabaseObject.Tables
