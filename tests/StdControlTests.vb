@@ -79,6 +79,7 @@ Public Class StdControlTests
         Run(frmHost, Sub() txtName.Focus(),
             Sub()
                 Assert.AreEqual(6, txtName.SelectionLength)
+                txtName.Text = "reloaded"
                 txtNext.Focus()
             End Sub,
             Sub()
