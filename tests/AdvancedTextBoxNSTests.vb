@@ -1,20 +1,17 @@
 <TestFixture>
 Public Class AdvancedTextBoxNSTests
-    Private frmHost As Form
+    Inherits BoxOnAForm
     Private atbNS As AdvancedTextBoxNS
     Private chkNS As StdCheckBox
-    Private btnBrowse As Button
     Private txtDescription As StdTextBox
 
     <SetUp>
     Public Sub PutTheBoxOnAForm()
-        frmHost = New Form
         atbNS = New AdvancedTextBoxNS With {.ParamName = "Colour", .CentralHandler = NewHandler()}
-        btnBrowse = New Button With {.Left = 110, .Text = "..."}
-        chkNS = New StdCheckBox With {.Top = 30, .Text = "Not specified"}
-        txtDescription = New StdTextBox With {.Top = 60}
-        frmHost.Controls.AddRange({atbNS, btnBrowse, chkNS, txtDescription})
-        atbNS.BrowseButton = btnBrowse
+        PutOnAForm(atbNS)
+        chkNS = New StdCheckBox With {.Top = 70, .Text = "Not specified"}
+        txtDescription = New StdTextBox With {.Top = 100}
+        frmHost.Controls.AddRange({chkNS, txtDescription})
         atbNS.NSCheckBox = chkNS
         atbNS.SetDescriptionTextBox = txtDescription
         atbNS.PopulateDetails(1)

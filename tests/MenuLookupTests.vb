@@ -2,19 +2,13 @@ Imports AdvancedSearch
 
 <TestFixture>
 Public Class MenuLookupTests
-    Private frmHost As Form
+    Inherits BoxOnAForm
     Private atbImage As AdvancedTextBox
-    Private btnBrowse As Button
-    Private txtNext As TextBox
 
     <SetUp>
     Public Sub PutTheBoxOnAForm()
-        frmHost = New Form
         atbImage = New AdvancedTextBox With {.MenuName = "mnuImages_ListBox", .CentralHandler = NewHandler()}
-        btnBrowse = New Button With {.Left = 110, .Text = "..."}
-        txtNext = New TextBox With {.Top = 40}
-        atbImage.BrowseButton = btnBrowse
-        frmHost.Controls.AddRange({atbImage, btnBrowse, txtNext})
+        PutOnAForm(atbImage)
     End Sub
 
     <Test>
@@ -33,7 +27,7 @@ Public Class MenuLookupTests
             Sub()
                 Dim frmList As Listing = CType(Form.ActiveForm, Listing)
                 Assert.AreEqual(2, frmList.dgListing.Rows_Count)
-                Click(frmList.dgListing, frmList.dgListing.GetRowDisplayRectangle(1, False).Location + New Size(20, 5))
+                ClickRow(frmList.dgListing, 1)
             End Sub,
             Sub() Answer("OK"), Wait(),
             Sub()

@@ -2,19 +2,13 @@ Imports ManageParameters
 
 <TestFixture>
 Public Class ParameterLookupTests
-    Private frmHost As Form
+    Inherits BoxOnAForm
     Private atbColour As AdvancedTextBox
-    Private btnBrowse As Button
-    Private txtNext As TextBox
 
     <SetUp>
     Public Sub PutTheBoxOnAForm()
-        frmHost = New Form
         atbColour = New AdvancedTextBox With {.ParamName = "Colour", .CentralHandler = NewHandler()}
-        btnBrowse = New Button With {.Left = 110, .Text = "..."}
-        txtNext = New TextBox With {.Top = 40}
-        atbColour.BrowseButton = btnBrowse
-        frmHost.Controls.AddRange({atbColour, btnBrowse, txtNext})
+        PutOnAForm(atbColour)
     End Sub
 
     <Test>
@@ -41,7 +35,7 @@ Public Class ParameterLookupTests
             Sub()
                 frmList = CType(Form.ActiveForm, frmParamListbox)
                 Assert.AreEqual(2, frmList.dgListing.Rows_Count)
-                Click(frmList.dgListing, frmList.dgListing.GetRowDisplayRectangle(1, False).Location + New Size(20, 5))
+                ClickRow(frmList.dgListing, 1)
             End Sub,
             Sub() Answer("OK"), Wait(),
             Sub()

@@ -52,6 +52,10 @@ Module Ui
         Process.Start("xdotool", String.Format("mousemove {0} {1} sleep 0.1 mousemove_relative 1 1", ptScreen.X, ptScreen.Y)).WaitForExit()
     End Sub
 
+    Public Sub ClickRow(ByVal dgGrid As DataGridView, ByVal iRow As Integer)
+        Click(dgGrid, dgGrid.GetRowDisplayRectangle(iRow, False).Location + New Size(20, 5))
+    End Sub
+
     ''' <summary>
     ''' Clicks the button of the open dialog (a message box or a listing) that shows that text.
     ''' </summary>
@@ -75,3 +79,20 @@ Module Ui
                End Sub
     End Function
 End Module
+
+''' <summary>
+''' A lookup box on a host form, followed by its browse button and the next field.
+''' </summary>
+Public MustInherit Class BoxOnAForm
+    Protected frmHost As Form
+    Protected btnBrowse As Button
+    Protected txtNext As TextBox
+
+    Protected Sub PutOnAForm(ByVal atbBox As AdvancedTextBox)
+        frmHost = New Form
+        btnBrowse = New Button With {.Left = 110, .Text = "..."}
+        txtNext = New TextBox With {.Top = 40}
+        frmHost.Controls.AddRange({atbBox, btnBrowse, txtNext})
+        atbBox.BrowseButton = btnBrowse
+    End Sub
+End Class
