@@ -886,6 +886,7 @@ Public Class AdvancedTextBox
     'If this is a multi line text box then a popup will show the full text
     Protected Overrides Sub OnMouseHover(ByVal e As System.EventArgs)
         Try
+            MyBase.OnMouseHover(e)          'Raise the normal event
             ' The tooltip is shown only for a looked-up value. It is suppressed while the box
             ' has focus so it does not cover the text being edited.
             If _lID > 0 AndAlso _bShowTextBoxTooltip Then
@@ -939,6 +940,7 @@ Public Class AdvancedTextBox
     Private Sub ClearImageDetails()
         Try
             If Not _btnImageBrowseButton Is Nothing Then
+                _btnImageBrowseButton.BackgroundImage = Nothing
                 _btnImageBrowseButton.Appearance.BackColor = System.Drawing.SystemColors.Control
                 ' The "..." caption marks the button as a plain browse button again.
                 _btnImageBrowseButton.Text = "..."

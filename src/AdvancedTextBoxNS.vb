@@ -203,11 +203,12 @@ Public Class AdvancedTextBoxNS
 
 
             Else 'This is the "we want to show the NS_Atb" handling
+                Dim blSupressMSG As Boolean = RepressMSG
                 RepressMSG = True
                 ' Ticking runs ChangeCheckBox, which clears Text and the description. So sCode
                 ' and sDescription must be assigned only after this line.
                 NSCheckBox.Checked = True
-                RepressMSG = False
+                RepressMSG = blSupressMSG
                 Text = sCode
                 If txtDescription IsNot Nothing Then
                     txtDescription.Text = sDescription
