@@ -642,20 +642,20 @@ Public Class AdvancedTextBox
             Dim frmListing As frmParamListbox
             Dim eResult As ManageParameters.RecordsFound
             Dim sText As String
-            Dim lHarnessID As Long
+            Dim lImageID As Long
             If Not bAlwaysBrowse Then
                 If bExactMatch Then
                     eInputType = SearchParam_Types.EXACT_MATCH
                 Else
                     eInputType = SearchParam_Types.PARTIAL_MATCH
                 End If
-                eResult = _prmParam.SearchParamID(_sParamName, eInputType, Me.Code, lEnumID, _sCode, _sDescription, _dNumericValue, lHarnessID, _hstSearchCondition)
+                eResult = _prmParam.SearchParamID(_sParamName, eInputType, Me.Code, lEnumID, _sCode, _sDescription, _dNumericValue, lImageID, _hstSearchCondition)
                 Select Case eResult
                     Case ManageParameters.RecordsFound.RECORD_FOUND
                         Me.ID = lEnumID
                         ' Parameters can carry their own image ID, which is separate from the
                         ' parameter ID.
-                        If lHarnessID > 0 Then LoadImageDetails(lHarnessID)
+                        If lImageID > 0 Then LoadImageDetails(lImageID)
                         Return True         'Success
                     Case ManageParameters.RecordsFound.RECORD_MULTI_FOUND, ManageParameters.RecordsFound.RECORD_NO_MATCH
                         ' RECORD_MULTI_FOUND and RECORD_NO_MATCH lead to the browse list. Any
@@ -685,8 +685,8 @@ Public Class AdvancedTextBox
                     Me.Description = frmListing.Description
                     Me.NumericValue = frmListing.NumField1
                     Me.ID = lEnumID
-                    lHarnessID = frmListing.ImageRefID
-                    If lHarnessID > 0 Then LoadImageDetails(lHarnessID)
+                    lImageID = frmListing.ImageRefID
+                    If lImageID > 0 Then LoadImageDetails(lImageID)
                     Return True     'Success
                 End If
             End If
