@@ -715,7 +715,7 @@ Public Class AdvancedTextBox
             bBrowse = bAlwaysBrowse
 
             frmListing = _chlHandler.ApplicationObject.GetForm(_sMenuName)
-            frmListing.QueryObject = CType(Me, iQueryGeneration)
+            frmListing.QueryObject = Me
             ' 20221214 71616 Assign any conditions to SearchCondition object in Listing form that are
             ' set in text box. i.e. txtMenuName.SearchCondition("ProcessTypeID") = Me.ProcessTypeID
             For Each sKey As String In _hstSearchCondition.Keys
@@ -971,12 +971,12 @@ Public Class AdvancedTextBox
                 ' adding Event. It is Nothing when there are no subscribers.
                 If Not ID_ChangedEvent Is Nothing Then
                     For Each d In ID_ChangedEvent.GetInvocationList
-                        RemoveHandler ID_Changed, CType(d, Global.AdvancedTextBox.AdvancedTextBox.ID_ChangedEventHandler)
+                        RemoveHandler ID_Changed, CType(d, ID_ChangedEventHandler)
                     Next d
                 End If
                 If Not EnterKey_PressedEvent Is Nothing Then
                     For Each d In EnterKey_PressedEvent.GetInvocationList
-                        RemoveHandler EnterKey_Pressed, CType(d, Global.AdvancedTextBox.AdvancedTextBox.EnterKey_PressedEventHandler)
+                        RemoveHandler EnterKey_Pressed, CType(d, EnterKey_PressedEventHandler)
                     Next d
                 End If
 
