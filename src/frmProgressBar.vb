@@ -13,7 +13,6 @@ Public Class frmProgressBar
         ' TopLevel must be False before the form can be added to another control's Controls
         ' collection.
         TopLevel = False
-        TopLevel = False
         InitializeComponent()
     End Sub
 
